@@ -2,6 +2,7 @@ Imports Microsoft.Win32
 Imports System.Net
 Imports System.IO
 Public Class Form1
+    Private UserHosts As Byte() = My.Resources.Original_HOSTS ' The HOSTS file as it was before X-Optimizer, the stock one if none.
     Private Function AppPath() As String
         Return Application.StartupPath
     End Function
@@ -9,7 +10,8 @@ Public Class Form1
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Try
-            IO.File.WriteAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS", My.Resources.Original_HOSTS) ' Restore Original HOSTS.
+            If File.Exists("C:\WINDOWS\system32\drivers\etc\HOSTS") AndAlso Not File.ReadAllText("C:\WINDOWS\system32\drivers\etc\HOSTS").Contains("18-07-2013") Then UserHosts = File.ReadAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS")
+            IO.File.WriteAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS", UserHosts) ' Restore Original HOSTS.
         Catch ex As Exception
             MessageBox.Show("Need admin rights, or your Antivirus blocks changes to X-Optimizer.", "X-Optimizer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -88,7 +90,7 @@ Public Class Form1
     Private Sub Form1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         Try
-            IO.File.WriteAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS", My.Resources.Original_HOSTS) ' Restore Original HOSTS.
+            IO.File.WriteAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS", UserHosts) ' Restore Original HOSTS.
         Catch ex As Exception
             MessageBox.Show("Need admin rights, or your Antivirus blocks changes to X-Optimizer.", "X-Optimizer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -98,7 +100,7 @@ Public Class Form1
     Private Sub Form1_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         Try
-            IO.File.WriteAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS", My.Resources.Original_HOSTS) ' Restore Original HOSTS.
+            IO.File.WriteAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS", UserHosts) ' Restore Original HOSTS.
         Catch ex As Exception
             MessageBox.Show("Need admin rights, or your Antivirus blocks changes to X-Optimizer.", "X-Optimizer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -170,7 +172,7 @@ Public Class Form1
 
             If fileBuffer.Contains("18-07-2013") Then
                 Try
-                    IO.File.WriteAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS", My.Resources.Original_HOSTS)
+                    IO.File.WriteAllBytes("C:\WINDOWS\system32\drivers\etc\HOSTS", UserHosts)
                     PictureBox1.Image = My.Resources.error_icon
                     Label1.Text = "Internet Protection is Disabled"
                     CheckBox_block_ads.Checked = False

@@ -216,9 +216,15 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Close_PutsTheStockHostsBack()
-        AsUser(Sub(f) f.Close())
-        Assert.Equal(My.Resources.Original_HOSTS, File.ReadAllBytes(HostsFile))
+    Public Sub Close_PutsTheUsersHostsBack()
+        Dim userHosts = Text.Encoding.ASCII.GetBytes("127.0.0.1 localhost" & vbCrLf & "10.0.0.5 fileserver" & vbCrLf)
+        File.WriteAllBytes(HostsFile, userHosts)
+        Try
+            AsUser(Sub(f) f.Close())
+            Assert.Equal(userHosts, File.ReadAllBytes(HostsFile))
+        Finally
+            File.WriteAllBytes(HostsFile, My.Resources.Original_HOSTS)
+        End Try
     End Sub
 
     <Fact>
