@@ -41,6 +41,8 @@ Public Class Form1
             Else
             End If
 
+        Catch ex As WebException ' Offline or no update host: X-Optimizer works without it.
+            MsgBox(ex.Message)
         Catch ex As Exception
             MsgBox(ex.Message)
             Application.Exit()

@@ -79,7 +79,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub UpdateCheck_TakesTheUpdatePathOrExitsOnError()
+    Public Sub UpdateCheck_TakesTheUpdatePathOrGoesOnOffline()
         File.WriteAllText(RunFolder & "/updatehost/latestVersion.txt", "1.0.0.1")
         File.WriteAllText("X_Optimizer.rar", "")
         Try
@@ -94,7 +94,7 @@ Public Class Form1Tests
         Dim updateHost = Net.WebRequest.DefaultWebProxy
         Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://updatehost.invalid")
         Try
-            AsUser(Sub(f) Assert.True(f.IsDisposed))
+            AsUser(Sub(f) Assert.False(f.IsDisposed))
         Finally
             Net.WebRequest.DefaultWebProxy = updateHost
         End Try
