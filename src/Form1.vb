@@ -225,78 +225,82 @@ Public Class Form1
         My.Settings.check_internet_latency = CheckBox_optimize_latency.CheckState
         My.Settings.Save()
 
-        If Label_os_version.Text.Contains("XP") Then
+        Try
+            If Label_os_version.Text.Contains("XP") Then
 
-            If CheckBox_optimize_latency.Checked = True Then
-                Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
-                netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
-                For Each subName In netKey.GetSubKeyNames()
-                    ipKey = netKey.OpenSubKey(subName, True)
-                    test = ipKey.GetValue("TcpAckFrequency")
-                    If test = "1" Then
-                        Continue For
-                    Else
-                        ipKey.SetValue("TcpAckFrequency", &H1)
-                        ipKey.SetValue("TcpDelAckTicks", &H0)
-                        ipKey.SetValue("MTU", &H5DC)
-                        Panel2.Visible = True
-                    End If
-                Next
+                If CheckBox_optimize_latency.Checked = True Then
+                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
+                    netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
+                    For Each subName In netKey.GetSubKeyNames()
+                        ipKey = netKey.OpenSubKey(subName, True)
+                        test = ipKey.GetValue("TcpAckFrequency")
+                        If test = "1" Then
+                            Continue For
+                        Else
+                            ipKey.SetValue("TcpAckFrequency", &H1)
+                            ipKey.SetValue("TcpDelAckTicks", &H0)
+                            ipKey.SetValue("MTU", &H5DC)
+                            Panel2.Visible = True
+                        End If
+                    Next
+                Else
+
+                    ' TcpAckFrequency: Specifies the number of received segments that can
+                    'be outstanding before an acknowledgment has to be sent.
+                    'Acknowledging every other received segment is recommended for optimal performance.
+
+                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, iTest As String
+                    netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
+                    For Each subName In netKey.GetSubKeyNames()
+                        ipKey = netKey.OpenSubKey(subName, True)
+                        iTest = ipKey.GetValue("TcpAckFrequency")
+                        If iTest = "1" Then
+                            ipKey.SetValue("TcpAckFrequency", &H2)
+                            ipKey.SetValue("TcpDelAckTicks", &H2)
+                            ipKey.SetValue("MTU", &HFFFFFFFF)
+                            Panel2.Visible = True
+                        Else
+                            Continue For
+                        End If
+
+                    Next
+                End If
             Else
+                If CheckBox_optimize_latency.Checked = True Then
+                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
+                    netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
+                    For Each subName In netKey.GetSubKeyNames()
+                        ipKey = netKey.OpenSubKey(subName, True)
+                        test = ipKey.GetValue("TcpAckFrequency")
+                        If test = "1" Then
+                            Continue For
+                        Else
+                            ipKey.SetValue("TcpAckFrequency", &H1)
+                            ipKey.SetValue("TcpNoDelay", &H1)
+                            Panel2.Visible = True
+                        End If
+                    Next
+                Else
 
-                ' TcpAckFrequency: Specifies the number of received segments that can
-                'be outstanding before an acknowledgment has to be sent.
-                'Acknowledging every other received segment is recommended for optimal performance.
 
-                Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, iTest As String
-                netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
-                For Each subName In netKey.GetSubKeyNames()
-                    ipKey = netKey.OpenSubKey(subName, True)
-                    iTest = ipKey.GetValue("TcpAckFrequency")
-                    If iTest = "1" Then
-                        ipKey.SetValue("TcpAckFrequency", &H2)
-                        ipKey.SetValue("TcpDelAckTicks", &H2)
-                        ipKey.SetValue("MTU", &HFFFFFFFFL)
-                        Panel2.Visible = True
-                    Else
-                        Continue For
-                    End If
-
-                Next
+                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
+                    netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
+                    For Each subName In netKey.GetSubKeyNames()
+                        ipKey = netKey.OpenSubKey(subName, True)
+                        test = ipKey.GetValue("TcpAckFrequency")
+                        If test = "1" Then
+                            ipKey.DeleteValue("TcpAckFrequency", True)
+                            ipKey.DeleteValue("TcpNoDelay", True)
+                            Panel2.Visible = True
+                        Else
+                            Continue For
+                        End If
+                    Next
+                End If
             End If
-        Else
-            If CheckBox_optimize_latency.Checked = True Then
-                Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
-                netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
-                For Each subName In netKey.GetSubKeyNames()
-                    ipKey = netKey.OpenSubKey(subName, True)
-                    test = ipKey.GetValue("TcpAckFrequency")
-                    If test = "1" Then
-                        Continue For
-                    Else
-                        ipKey.SetValue("TcpAckFrequency", &H1)
-                        ipKey.SetValue("TcpNoDelay", &H1)
-                        Panel2.Visible = True
-                    End If
-                Next
-            Else
-
-
-                Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
-                netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
-                For Each subName In netKey.GetSubKeyNames()
-                    ipKey = netKey.OpenSubKey(subName, True)
-                    test = ipKey.GetValue("TcpAckFrequency")
-                    If test = "1" Then
-                        ipKey.DeleteValue("TcpAckFrequency", True)
-                        ipKey.DeleteValue("TcpNoDelay", True)
-                        Panel2.Visible = True
-                    Else
-                        Continue For
-                    End If
-                Next
-            End If
-        End If
+        Catch ex As Exception
+            MessageBox.Show("Need admin rights, or your Antivirus blocks changes to X-Optimizer.", "X-Optimizer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
 
     End Sub
 
@@ -305,142 +309,146 @@ Public Class Form1
         My.Settings.check_tcp_optimizer = CheckBox_tcp_optimizer.CheckState
         My.Settings.Save()
 
-        If Label_os_version.Text.Contains("XP") Then
+        Try
+            If Label_os_version.Text.Contains("XP") Then
 
-            If CheckBox_tcp_optimizer.Checked = True Then
-                Dim oKey As RegistryKey, test1 As String
-                oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
-                test1 = oKey.GetValue("DefaultTTL")
-                If test1 = "64" Then
+                If CheckBox_tcp_optimizer.Checked = True Then
+                    Dim oKey As RegistryKey, test1 As String
+                    oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
+                    test1 = oKey.GetValue("DefaultTTL")
+                    If test1 = "64" Then
+                    Else
+                        oKey.SetValue("DefaultTTL", &H40)
+                        oKey.SetValue("TCPMaxDupAcks", &H2)
+                        oKey.SetValue("Tcp1323Opts", &H1)
+                        ' RWIN Fix
+                        oKey.SetValue("MaxUserPort", &HFFFE)
+                        oKey.SetValue("TCPTimedWaitDelay", &H1E)
+                        oKey.SetValue("SackOpts", &H1)
+                        oKey.SetValue("EnablePMTUBHDetect", &H1)
+                        oKey.SetValue("EnablePMTUDiscovery", &H1)
+                        oKey.SetValue("GlobalMaxTcpWindowSize", &HFFFF)
+                        oKey.SetValue("TcpWindowSize", &HFBA4)
+                        Panel2.Visible = True
+                    End If
                 Else
-                    oKey.SetValue("DefaultTTL", &H40)
-                    oKey.SetValue("TCPMaxDupAcks", &H2)
-                    oKey.SetValue("Tcp1323Opts", &H1)
-                    ' RWIN Fix
-                    oKey.SetValue("MaxUserPort", &HFFFE)
-                    oKey.SetValue("TCPTimedWaitDelay", &H1E)
-                    oKey.SetValue("SackOpts", &H1)
-                    oKey.SetValue("EnablePMTUBHDetect", &H1)
-                    oKey.SetValue("EnablePMTUDiscovery", &H1)
-                    oKey.SetValue("GlobalMaxTcpWindowSize", &HFFFF)
-                    oKey.SetValue("TcpWindowSize", &HFBA4)
-                    Panel2.Visible = True
+                    Dim oKey As RegistryKey, test1 As String
+                    oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
+                    test1 = oKey.GetValue("DefaultTTL")
+                    If test1 = "64" Then
+                        oKey.SetValue("DefaultTTL", &H80)
+                        oKey.SetValue("TCPMaxDupAcks", &H2)
+                        oKey.SetValue("Tcp1323Opts", &H3)
+                        ' RWIN Fix
+                        oKey.SetValue("MaxUserPort", &H1388)
+                        oKey.SetValue("TCPTimedWaitDelay", &HF0)
+                        oKey.SetValue("SackOpts", &H1)
+                        oKey.SetValue("EnablePMTUBHDetect", &H0)
+                        oKey.SetValue("EnablePMTUDiscovery", &H1)
+                        oKey.DeleteValue("GlobalMaxTcpWindowSize", True)
+                        'RWIN Fix
+                        oKey.SetValue("TcpWindowSize", &HFFFF)
+                        Panel2.Visible = True
+                    Else
+                        ' Leave Original value=64
+                    End If
                 End If
-            Else
-                Dim oKey As RegistryKey, test1 As String
-                oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
-                test1 = oKey.GetValue("DefaultTTL")
-                If test1 = "64" Then
-                    oKey.SetValue("DefaultTTL", &H80)
-                    oKey.SetValue("TCPMaxDupAcks", &H2)
-                    oKey.SetValue("Tcp1323Opts", &H3)
-                    ' RWIN Fix
-                    oKey.SetValue("MaxUserPort", &H1388)
-                    oKey.SetValue("TCPTimedWaitDelay", &HF0)
-                    oKey.SetValue("SackOpts", &H1)
-                    oKey.SetValue("EnablePMTUBHDetect", &H0)
-                    oKey.SetValue("EnablePMTUDiscovery", &H1)
-                    oKey.DeleteValue("GlobalMaxTcpWindowSize", True)
-                    'RWIN Fix
-                    oKey.SetValue("TcpWindowSize", &HFFFF)
-                    Panel2.Visible = True
+
+                If CheckBox_tcp_optimizer.Checked = True Then
+                    Dim oKey As RegistryKey, test1 As String
+                    oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
+                    test1 = oKey.GetValue("LocalPriority")
+                    If test1 = "5" Then
+
+                    Else
+                        oKey.SetValue("LocalPriority", &H5)
+                        oKey.SetValue("HostsPriority", &H6)
+                        oKey.SetValue("DnsPriority", &H7)
+                        oKey.SetValue("NetbtPriority", &H8)
+                        Panel2.Visible = True
+                    End If
                 Else
-                    ' Leave Original value=64
+                    Dim oKey As RegistryKey, test1 As String
+                    oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
+                    test1 = oKey.GetValue("LocalPriority")
+                    If test1 = "5" Then
+
+                        oKey.SetValue("LocalPriority", &H1F3)
+                        oKey.SetValue("HostsPriority", &H1F4)
+                        oKey.SetValue("DnsPriority", &H7D0)
+                        oKey.SetValue("NetbtPriority", &H7D1)
+                        Panel2.Visible = True
+                    Else
+                    End If
                 End If
+
+
+            Else ' Windows 7
+                If CheckBox_tcp_optimizer.Checked = True Then
+                    Dim oKey As RegistryKey, test1 As String
+                    oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
+                    test1 = oKey.GetValue("DefaultTTL")
+                    If test1 = "64" Then
+                    Else
+                        oKey.SetValue("DefaultTTL", &H40)
+                        oKey.SetValue("EnableTCPA", &H1)
+                        oKey.SetValue("Tcp1323Opts", &H1)
+                        oKey.SetValue("TCPMaxDataRetransmissions", &H7)
+                        oKey.SetValue("TCPTimedWaitDelay", &H1E)
+                        oKey.SetValue("SynAttackProtect", &H1)
+                        oKey.SetValue("EnableDCA", &H1)
+                        Panel2.Visible = True
+                    End If
+                Else
+
+                    Dim oKey As RegistryKey, test1 As String
+                    oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
+                    test1 = oKey.GetValue("DefaultTTL")
+                    If test1 = "64" Then
+                        oKey.DeleteValue("DefaultTTL", True)
+                        oKey.DeleteValue("EnableTCPA", True)
+                        oKey.SetValue("Tcp1323Opts", &H0)
+                        oKey.SetValue("TCPMaxDataRetransmissions", &H5)
+                        oKey.SetValue("TCPTimedWaitDelay", &HF0)
+                        oKey.DeleteValue("SynAttackProtect", True)
+                        oKey.DeleteValue("EnableDCA", True)
+                        Panel2.Visible = True
+                    Else
+                    End If
+                End If
+
+                If CheckBox_tcp_optimizer.Checked = True Then
+                    Dim cKey As RegistryKey, test2 As String
+                    cKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
+                    test2 = cKey.GetValue("LocalPriority")
+                    If test2 = "4" Then
+
+                    Else
+                        cKey.SetValue("LocalPriority", &H4)
+                        cKey.SetValue("HostsPriority", &H5)
+                        cKey.SetValue("DnsPriority", &H6)
+                        cKey.SetValue("NetbtPriority", &H7)
+                        Panel2.Visible = True
+                    End If
+                Else
+                    Dim cKey As RegistryKey, test2 As String
+                    cKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
+                    test2 = cKey.GetValue("LocalPriority")
+                    If test2 = "4" Then
+                        cKey.SetValue("LocalPriority", &H1F3)
+                        cKey.SetValue("HostsPriority", &H1F4)
+                        cKey.SetValue("DnsPriority", &H7D0)
+                        cKey.SetValue("NetbtPriority", &H7D1)
+                        Panel2.Visible = True
+                    Else
+                    End If
+
+                End If
+
             End If
-
-            If CheckBox_tcp_optimizer.Checked = True Then
-                Dim oKey As RegistryKey, test1 As String
-                oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
-                test1 = oKey.GetValue("LocalPriority")
-                If test1 = "5" Then
-
-                Else
-                    oKey.SetValue("LocalPriority", &H5)
-                    oKey.SetValue("HostsPriority", &H6)
-                    oKey.SetValue("DnsPriority", &H7)
-                    oKey.SetValue("NetbtPriority", &H8)
-                    Panel2.Visible = True
-                End If
-            Else
-                Dim oKey As RegistryKey, test1 As String
-                oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
-                test1 = oKey.GetValue("LocalPriority")
-                If test1 = "5" Then
-
-                    oKey.SetValue("LocalPriority", &H1F3)
-                    oKey.SetValue("HostsPriority", &H1F4)
-                    oKey.SetValue("DnsPriority", &H7D0)
-                    oKey.SetValue("NetbtPriority", &H7D1)
-                    Panel2.Visible = True
-                Else
-                End If
-            End If
-
-
-        Else ' Windows 7
-            If CheckBox_tcp_optimizer.Checked = True Then
-                Dim oKey As RegistryKey, test1 As String
-                oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
-                test1 = oKey.GetValue("DefaultTTL")
-                If test1 = "64" Then
-                Else
-                    oKey.SetValue("DefaultTTL", &H40)
-                    oKey.SetValue("EnableTCPA", &H1)
-                    oKey.SetValue("Tcp1323Opts", &H1)
-                    oKey.SetValue("TCPMaxDataRetransmissions", &H7)
-                    oKey.SetValue("TCPTimedWaitDelay", &H1E)
-                    oKey.SetValue("SynAttackProtect", &H1)
-                    oKey.SetValue("EnableDCA", &H1)
-                    Panel2.Visible = True
-                End If
-            Else
-
-                Dim oKey As RegistryKey, test1 As String
-                oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
-                test1 = oKey.GetValue("DefaultTTL")
-                If test1 = "64" Then
-                    oKey.DeleteValue("DefaultTTL", True)
-                    oKey.DeleteValue("EnableTCPA", True)
-                    oKey.SetValue("Tcp1323Opts", &H0)
-                    oKey.SetValue("TCPMaxDataRetransmissions", &H5)
-                    oKey.SetValue("TCPTimedWaitDelay", &HF0)
-                    oKey.DeleteValue("SynAttackProtect", True)
-                    oKey.DeleteValue("EnableDCA", True)
-                    Panel2.Visible = True
-                Else
-                End If
-            End If
-
-            If CheckBox_tcp_optimizer.Checked = True Then
-                Dim cKey As RegistryKey, test2 As String
-                cKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
-                test2 = cKey.GetValue("LocalPriority")
-                If test2 = "4" Then
-
-                Else
-                    cKey.SetValue("LocalPriority", &H4)
-                    cKey.SetValue("HostsPriority", &H5)
-                    cKey.SetValue("DnsPriority", &H6)
-                    cKey.SetValue("NetbtPriority", &H7)
-                    Panel2.Visible = True
-                End If
-            Else
-                Dim cKey As RegistryKey, test2 As String
-                cKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
-                test2 = cKey.GetValue("LocalPriority")
-                If test2 = "4" Then
-                    cKey.SetValue("LocalPriority", &H1F3)
-                    cKey.SetValue("HostsPriority", &H1F4)
-                    cKey.SetValue("DnsPriority", &H7D0)
-                    cKey.SetValue("NetbtPriority", &H7D1)
-                    Panel2.Visible = True
-                Else
-                End If
-
-            End If
-
-        End If
+        Catch ex As Exception
+            MessageBox.Show("Need admin rights, or your Antivirus blocks changes to X-Optimizer.", "X-Optimizer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
 
 
     End Sub
@@ -450,15 +458,19 @@ Public Class Form1
         My.Settings.check_win_start = CheckBox_win_start.CheckState
         My.Settings.Save()
 
-        If CheckBox_win_start.Checked = True Then
-            Dim AppKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
-            AppKey.SetValue("X-Optimizer", AppPath() & "\X-Optimizer.exe")
-            AppKey.Close()
-        Else
-            Dim AppKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
-            AppKey.DeleteValue("X-Optimizer")
-            AppKey.Close()
-        End If
+        Try
+            If CheckBox_win_start.Checked = True Then
+                Dim AppKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
+                AppKey.SetValue("X-Optimizer", AppPath() & "\X-Optimizer.exe")
+                AppKey.Close()
+            Else
+                Dim AppKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
+                AppKey.DeleteValue("X-Optimizer")
+                AppKey.Close()
+            End If
+        Catch ex As Exception
+            MessageBox.Show("Need admin rights, or your Antivirus blocks changes to X-Optimizer.", "X-Optimizer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
 
     End Sub
 
