@@ -31,12 +31,12 @@ Public Class Form1
             Dim latestVersion As String = wc.DownloadString("http://www.updatehost.example/updates/xoptimizer/latestVersion.txt")
 
             If latestVersion <> File.ReadAllText("latestVersion.txt") Then
-                MsgBox("There is a new version of X-Optimizer " & latestVersion.ToString & " available", MsgBoxStyle.Information)
+                MsgBox("There is a new version of X-Optimizer " & latestVersion & " available", MsgBoxStyle.Information)
                 File.Delete("X_Optimizer.rar")
-                MsgBox("Update a new version of X-Optimizer " & latestVersion.ToString, MsgBoxStyle.Information)
+                MsgBox("Update a new version of X-Optimizer " & latestVersion, MsgBoxStyle.Information)
                 Process.Start("http://updatehost.example/updates/xoptimizer/X_Optimizer.rar")
                 Process.Start("http://northwindlabs.example")
-                MsgBox("Download the new version of X-Optimizer " & latestVersion.ToString & ", extract the rar files on current directory and run the new version.", MsgBoxStyle.Information)
+                MsgBox("Download the new version of X-Optimizer " & latestVersion & ", extract the rar files on current directory and run the new version.", MsgBoxStyle.Information)
                 Application.Exit()
             Else
             End If
