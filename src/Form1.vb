@@ -229,12 +229,12 @@ Public Class Form1
             If Label_os_version.Text.Contains("XP") Then
 
                 If CheckBox_optimize_latency.Checked = True Then
-                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
+                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, ackFrequency As String
                     netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
                     For Each subName In netKey.GetSubKeyNames()
                         ipKey = netKey.OpenSubKey(subName, True)
-                        test = ipKey.GetValue("TcpAckFrequency")
-                        If test = "1" Then
+                        ackFrequency = ipKey.GetValue("TcpAckFrequency")
+                        If ackFrequency = "1" Then
                             Continue For
                         Else
                             ipKey.SetValue("TcpAckFrequency", &H1)
@@ -249,12 +249,12 @@ Public Class Form1
                     'be outstanding before an acknowledgment has to be sent.
                     'Acknowledging every other received segment is recommended for optimal performance.
 
-                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, iTest As String
+                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, ackFrequency As String
                     netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
                     For Each subName In netKey.GetSubKeyNames()
                         ipKey = netKey.OpenSubKey(subName, True)
-                        iTest = ipKey.GetValue("TcpAckFrequency")
-                        If iTest = "1" Then
+                        ackFrequency = ipKey.GetValue("TcpAckFrequency")
+                        If ackFrequency = "1" Then
                             ipKey.SetValue("TcpAckFrequency", &H2)
                             ipKey.SetValue("TcpDelAckTicks", &H2)
                             ipKey.SetValue("MTU", &HFFFFFFFF)
@@ -267,12 +267,12 @@ Public Class Form1
                 End If
             Else
                 If CheckBox_optimize_latency.Checked = True Then
-                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
+                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, ackFrequency As String
                     netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
                     For Each subName In netKey.GetSubKeyNames()
                         ipKey = netKey.OpenSubKey(subName, True)
-                        test = ipKey.GetValue("TcpAckFrequency")
-                        If test = "1" Then
+                        ackFrequency = ipKey.GetValue("TcpAckFrequency")
+                        If ackFrequency = "1" Then
                             Continue For
                         Else
                             ipKey.SetValue("TcpAckFrequency", &H1)
@@ -283,12 +283,12 @@ Public Class Form1
                 Else
 
 
-                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, test As String
+                    Dim netKey As RegistryKey, ipKey As RegistryKey, subName As String, ackFrequency As String
                     netKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters\Interfaces")
                     For Each subName In netKey.GetSubKeyNames()
                         ipKey = netKey.OpenSubKey(subName, True)
-                        test = ipKey.GetValue("TcpAckFrequency")
-                        If test = "1" Then
+                        ackFrequency = ipKey.GetValue("TcpAckFrequency")
+                        If ackFrequency = "1" Then
                             ipKey.DeleteValue("TcpAckFrequency", True)
                             ipKey.DeleteValue("TcpNoDelay", True)
                             Panel2.Visible = True
@@ -313,10 +313,10 @@ Public Class Form1
             If Label_os_version.Text.Contains("XP") Then
 
                 If CheckBox_tcp_optimizer.Checked = True Then
-                    Dim oKey As RegistryKey, test1 As String
+                    Dim oKey As RegistryKey, defaultTTL As String
                     oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
-                    test1 = oKey.GetValue("DefaultTTL")
-                    If test1 = "64" Then
+                    defaultTTL = oKey.GetValue("DefaultTTL")
+                    If defaultTTL = "64" Then
                     Else
                         oKey.SetValue("DefaultTTL", &H40)
                         oKey.SetValue("TCPMaxDupAcks", &H2)
@@ -332,10 +332,10 @@ Public Class Form1
                         Panel2.Visible = True
                     End If
                 Else
-                    Dim oKey As RegistryKey, test1 As String
+                    Dim oKey As RegistryKey, defaultTTL As String
                     oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
-                    test1 = oKey.GetValue("DefaultTTL")
-                    If test1 = "64" Then
+                    defaultTTL = oKey.GetValue("DefaultTTL")
+                    If defaultTTL = "64" Then
                         oKey.SetValue("DefaultTTL", &H80)
                         oKey.SetValue("TCPMaxDupAcks", &H2)
                         oKey.SetValue("Tcp1323Opts", &H3)
@@ -355,10 +355,10 @@ Public Class Form1
                 End If
 
                 If CheckBox_tcp_optimizer.Checked = True Then
-                    Dim oKey As RegistryKey, test1 As String
+                    Dim oKey As RegistryKey, localPriority As String
                     oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
-                    test1 = oKey.GetValue("LocalPriority")
-                    If test1 = "5" Then
+                    localPriority = oKey.GetValue("LocalPriority")
+                    If localPriority = "5" Then
 
                     Else
                         oKey.SetValue("LocalPriority", &H5)
@@ -368,10 +368,10 @@ Public Class Form1
                         Panel2.Visible = True
                     End If
                 Else
-                    Dim oKey As RegistryKey, test1 As String
+                    Dim oKey As RegistryKey, localPriority As String
                     oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
-                    test1 = oKey.GetValue("LocalPriority")
-                    If test1 = "5" Then
+                    localPriority = oKey.GetValue("LocalPriority")
+                    If localPriority = "5" Then
 
                         oKey.SetValue("LocalPriority", &H1F3)
                         oKey.SetValue("HostsPriority", &H1F4)
@@ -385,10 +385,10 @@ Public Class Form1
 
             Else ' Windows 7
                 If CheckBox_tcp_optimizer.Checked = True Then
-                    Dim oKey As RegistryKey, test1 As String
+                    Dim oKey As RegistryKey, defaultTTL As String
                     oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
-                    test1 = oKey.GetValue("DefaultTTL")
-                    If test1 = "64" Then
+                    defaultTTL = oKey.GetValue("DefaultTTL")
+                    If defaultTTL = "64" Then
                     Else
                         oKey.SetValue("DefaultTTL", &H40)
                         oKey.SetValue("EnableTCPA", &H1)
@@ -401,10 +401,10 @@ Public Class Form1
                     End If
                 Else
 
-                    Dim oKey As RegistryKey, test1 As String
+                    Dim oKey As RegistryKey, defaultTTL As String
                     oKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\Parameters", True)
-                    test1 = oKey.GetValue("DefaultTTL")
-                    If test1 = "64" Then
+                    defaultTTL = oKey.GetValue("DefaultTTL")
+                    If defaultTTL = "64" Then
                         oKey.DeleteValue("DefaultTTL", True)
                         oKey.DeleteValue("EnableTCPA", True)
                         oKey.SetValue("Tcp1323Opts", &H0)
@@ -418,10 +418,10 @@ Public Class Form1
                 End If
 
                 If CheckBox_tcp_optimizer.Checked = True Then
-                    Dim cKey As RegistryKey, test2 As String
+                    Dim cKey As RegistryKey, localPriority As String
                     cKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
-                    test2 = cKey.GetValue("LocalPriority")
-                    If test2 = "4" Then
+                    localPriority = cKey.GetValue("LocalPriority")
+                    If localPriority = "4" Then
 
                     Else
                         cKey.SetValue("LocalPriority", &H4)
@@ -431,10 +431,10 @@ Public Class Form1
                         Panel2.Visible = True
                     End If
                 Else
-                    Dim cKey As RegistryKey, test2 As String
+                    Dim cKey As RegistryKey, localPriority As String
                     cKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\Tcpip\ServiceProvider", True)
-                    test2 = cKey.GetValue("LocalPriority")
-                    If test2 = "4" Then
+                    localPriority = cKey.GetValue("LocalPriority")
+                    If localPriority = "4" Then
                         cKey.SetValue("LocalPriority", &H1F3)
                         cKey.SetValue("HostsPriority", &H1F4)
                         cKey.SetValue("DnsPriority", &H7D0)
